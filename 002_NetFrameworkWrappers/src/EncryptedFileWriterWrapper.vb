@@ -1,0 +1,45 @@
+'Summary: Wrapper class to interface with IO.StreamWriter
+'         Creates an RC2 encryption stream, with an empty IV by default.
+<System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.AutoDual)> _
+Public Class EncryptedFileWriterWrapper
+
+    Dim fs As System.IO.FileStream
+    Dim cs As System.Security.Cryptography.CryptoStream
+    Dim sw As System.IO.StreamWriter
+
+    Public Sub Open(ByVal fileName As String, ByVal password As String, ByVal append As Boolean, Optional ByVal IV As String = "")
+        Dim IVByte As Byte()
+
+        If IV = String.Empty Then
+            IVByte = New Byte() {0, 0, 0, 0, 0, 0, 0, 0}
+        Else
+            Dim enc1 As New System.Text.ASCIIEncoding()
+            IVByte = enc1.GetBytes(IV)
+
+        End If
+
+        Dim r As New System.Security.Cryptography.RC2CryptoServiceProvider()
+        r.IV = IVByte
+        Dim pdb As New System.Security.Cryptography.PasswordDeriveBytes(password, Nothing)
+        r.Key = pdb.CryptDeriveKey("RC2", "SHA1", 128, IVByte)
+
+        fs = New System.IO.FileStream(fileName, IIf(append, IO.FileMode.Append, IO.FileMode.Create), IO.FileAccess.Write)
+        cs = New System.Security.Cryptography.CryptoStream(fs, r.CreateEncryptor(), System.Security.Cryptography.CryptoStreamMode.Write)
+        sw = New System.IO.StreamWriter(cs)
+    End Sub
+
+    Public Sub WriteLine(ByVal value As String)
+        sw.WriteLine(value)
+    End Sub
+
+    Public Sub Write(ByVal value As String)
+        sw.Write(value)
+    End Sub
+
+    Public Sub Close()
+        On Error Resume Next
+        If Not sw Is Nothing Then sw.Close()
+        If Not cs Is Nothing Then cs.Close()
+        If Not fs Is Nothing Then fs.Close()
+    End Sub
+End Class
