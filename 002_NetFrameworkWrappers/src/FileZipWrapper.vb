@@ -10,7 +10,7 @@ Public Class FileZipWrapper
 
         Try
             zippedFileStream = New ICSharpCode.SharpZipLib.Zip.ZipOutputStream(System.IO.File.Create(dest))
-            ZipCurrent(zippedFileStream, "")
+            ZipCurrent(zippedFileStream, source)
         Finally
             Try
                 System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase = currentAppDirectory
@@ -31,7 +31,7 @@ Public Class FileZipWrapper
             AddFileToArchive(output, oFileInfo)
         Next
         For Each oDirInfo As System.IO.DirectoryInfo In oCurrentDirectory.GetDirectories()
-            ZipCurrent(output, oDirInfo.Name)
+            ZipCurrent(output, oDirInfo.FullName)
         Next
     End Sub
 
@@ -39,7 +39,7 @@ Public Class FileZipWrapper
         Dim ze As ICSharpCode.SharpZipLib.Zip.ZipEntry = New ICSharpCode.SharpZipLib.Zip.ZipEntry(fi.Name)
         ze.ExternalFileAttributes = CType(fi.Attributes, Integer)
         ze.Size = fi.Length
-        Dim fileStream As System.IO.FileStream = System.IO.File.OpenRead(fi.Name)
+        Dim fileStream As System.IO.FileStream = System.IO.File.OpenRead(fi.FullName)
         Try
             WriteFileData(output, fileStream, ze)
         Finally
