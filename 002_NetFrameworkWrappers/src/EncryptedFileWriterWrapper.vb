@@ -26,6 +26,7 @@ Public Class EncryptedFileWriterWrapper
         fs = New System.IO.FileStream(fileName, IIf(append, IO.FileMode.Append, IO.FileMode.Create), IO.FileAccess.Write)
         cs = New System.Security.Cryptography.CryptoStream(fs, r.CreateEncryptor(), System.Security.Cryptography.CryptoStreamMode.Write)
         sw = New System.IO.StreamWriter(cs)
+        sw.NewLine = vbCrLf
     End Sub
 
     Public Sub WriteLine(ByVal value As String)

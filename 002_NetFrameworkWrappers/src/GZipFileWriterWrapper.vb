@@ -12,6 +12,7 @@ Public Class GZipFileWriterWrapper
         fs = New System.IO.FileStream(fileName, IO.FileMode.Create, IO.FileAccess.Write)
         zs = New ICSharpCode.SharpZipLib.GZip.GZipOutputStream(fs)
         sw = New System.IO.StreamWriter(zs)
+        sw.NewLine = vbCrLf
     End Sub
 
     Public Sub WriteLine(ByVal value As String)
