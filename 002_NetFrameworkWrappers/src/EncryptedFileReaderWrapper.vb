@@ -22,8 +22,7 @@ Public Class EncryptedFileReaderWrapper
 
         Dim r As New System.Security.Cryptography.RC2CryptoServiceProvider()
         r.IV = IVByte
-        Dim pdb As New System.Security.Cryptography.PasswordDeriveBytes(password, Nothing)
-        r.Key = pdb.CryptDeriveKey("RC2", "SHA1", 128, IVByte)
+        r.Key = CryptoApi.CryptDeriveKey(password, 128)
 
         fs = New System.IO.FileStream(fileName, IO.FileMode.Open, IO.FileAccess.Read)
         cs = New System.Security.Cryptography.CryptoStream(fs, r.CreateDecryptor(), System.Security.Cryptography.CryptoStreamMode.Read)

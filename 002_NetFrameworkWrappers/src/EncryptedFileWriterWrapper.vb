@@ -20,8 +20,7 @@ Public Class EncryptedFileWriterWrapper
 
         Dim r As New System.Security.Cryptography.RC2CryptoServiceProvider()
         r.IV = IVByte
-        Dim pdb As New System.Security.Cryptography.PasswordDeriveBytes(password, Nothing)
-        r.Key = pdb.CryptDeriveKey("RC2", "SHA1", 128, IVByte)
+        r.Key = CryptoApi.CryptDeriveKey(password, 128)
 
         fs = New System.IO.FileStream(fileName, IIf(append, IO.FileMode.Append, IO.FileMode.Create), IO.FileAccess.Write)
         cs = New System.Security.Cryptography.CryptoStream(fs, r.CreateEncryptor(), System.Security.Cryptography.CryptoStreamMode.Write)
