@@ -12,13 +12,8 @@ Public Class WebClientTest
 
     Public Sub New()
 
-        ' File.Copy without overwrite throws if the target exists, so any older copy is removed
-        ' first.
-        If File.Exists(downloadFileName) Then
-            File.Delete(downloadFileName)
-        End If
-
-        File.Copy(referenceFile, downloadFileName)
+        ' File.Copy with overwrite replaces any older copy left by an earlier run.
+        File.Copy(referenceFile, downloadFileName, True)
 
     End Sub
 
