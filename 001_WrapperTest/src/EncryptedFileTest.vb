@@ -58,10 +58,10 @@ Public Class EncryptedFileTest
         reader.Open(fileName, "p", "")
         Dim results As Boolean
         ' Passes only when decryption throws a CryptographicException whose message begins with
-        ' "Bad Data" (the Windows CryptoAPI's wording) or "Bad PKCS7 padding" (Mono's). Any other
-        ' exception reaches the caller.
+        ' "Bad Data" (the Windows CryptoAPI's wording) or "Bad PKCS7 padding" (Mono's); text read
+        ' back leaves results False. Any other exception reaches the caller.
         Try
-            results = CBool(reader.ReadToEnd())
+            reader.ReadToEnd()
         Catch ex As CryptographicException
             If ex.Message.StartsWith("Bad Data") OrElse ex.Message.StartsWith("Bad PKCS7 padding") Then
                 results = True

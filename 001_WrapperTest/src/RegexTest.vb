@@ -35,8 +35,8 @@ Public Class RegexTest
         Dim w As New RegexWrapper
         w.SetExpression("[a]")
         Dim result As String() = w.Matches("abcabcabc")
-        ' Fewer matches than expected fails before any element is compared.
-        If (result.Length < x.Length) Then
+        ' Fewer or more matches than expected fails before any element is compared.
+        If (result.Length <> x.Length) Then
             Return False
         End If
 
@@ -63,7 +63,7 @@ Public Class RegexTest
         w.SetIgnoreCase()
         w.SetExpression("[A]")
         Dim result As String() = w.Matches("abcabcabc")
-        If (result.Length < x.Length) Then
+        If (result.Length <> x.Length) Then
             Return False
         End If
 

@@ -14,7 +14,7 @@ Module WrapperTestTests
         ShowResults("Form1.Test", AddressOf Form1Test)
         ShowResults("GZipWrappers.Bytes", AddressOf GZipBytes)
         ShowResults("FileZipWrapper.UnzipFile", AddressOf UnzipFile)
-        ShowResults("EncryptedWrappers.IV", AddressOf EncryptedWithIV)
+        ShowResults("EncryptedWrappers.IVAndAppend", AddressOf EncryptedWithIVAndAppend)
         Console.WriteLine(passed & " passed, " & failed & " failed")
         Return IIf(failed = 0, 0, 1)
     End Function
@@ -84,8 +84,9 @@ Module WrapperTestTests
         Return False
     End Function
 
-    ' Reads back under the same IV; under the default IV the first line no longer matches.
-    Function EncryptedWithIV() As Boolean
+    ' Reads back under the same IV; under the default IV the first line no longer matches. A line
+    ' appended later reads back after the first two.
+    Function EncryptedWithIVAndAppend() As Boolean
         Dim writer As New EncryptedFileWriterWrapper
         writer.Open("iv.bin", "Password", False, "12345678")
         writer.WriteLine("First line")
@@ -100,6 +101,15 @@ Module WrapperTestTests
         reader = New EncryptedFileReaderWrapper
         reader.Open("iv.bin", "Password")
         results = results AndAlso reader.ReadLine() <> "First line"
+        reader.Close()
+
+        writer = New EncryptedFileWriterWrapper
+        writer.Open("iv.bin", "Password", True, "12345678")
+        writer.WriteLine("Third line")
+        writer.Close()
+        reader = New EncryptedFileReaderWrapper
+        reader.Open("iv.bin", "Password", "12345678")
+        results = results AndAlso reader.ReadToEnd() = "First line" & vbCrLf & "Second lineThird line" & vbCrLf
         reader.Close()
         Return results
     End Function

@@ -22,10 +22,24 @@ Public Class EncryptedFileWriterWrapper
         r.IV = IVByte
         r.Key = CryptoApi.CryptDeriveKey(password, 128)
 
-        fs = New System.IO.FileStream(fileName, IIf(append, IO.FileMode.Append, IO.FileMode.Create), IO.FileAccess.Write)
+        ' A second padded ciphertext after the first can't be read back, so on append the file's
+        ' text is decrypted here and written again ahead of the new text.
+        Dim existing As String = ""
+        If append AndAlso System.IO.File.Exists(fileName) AndAlso New System.IO.FileInfo(fileName).Length > 0 Then
+            Dim reader As New EncryptedFileReaderWrapper()
+            Try
+                reader.Open(fileName, password, IV)
+                existing = reader.ReadToEnd()
+            Finally
+                reader.Close()
+            End Try
+        End If
+
+        fs = New System.IO.FileStream(fileName, IO.FileMode.Create, IO.FileAccess.Write)
         cs = New System.Security.Cryptography.CryptoStream(fs, r.CreateEncryptor(), System.Security.Cryptography.CryptoStreamMode.Write)
         sw = New System.IO.StreamWriter(cs)
         sw.NewLine = vbCrLf
+        sw.Write(existing)
     End Sub
 
     Public Sub WriteLine(ByVal value As String)
@@ -39,7 +53,10 @@ Public Class EncryptedFileWriterWrapper
     Public Sub Close()
         On Error Resume Next
         If Not sw Is Nothing Then sw.Close()
+        Dim closeError As System.Exception = Err.GetException()
         If Not cs Is Nothing Then cs.Close()
         If Not fs Is Nothing Then fs.Close()
+        On Error GoTo 0
+        If Not closeError Is Nothing Then Throw closeError
     End Sub
 End Class

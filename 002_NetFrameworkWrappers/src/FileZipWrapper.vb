@@ -68,8 +68,9 @@ Public Class FileZipWrapper
         entry.Size = fi.Length
         Dim fileStream As System.IO.FileStream = System.IO.File.OpenRead(source)
 
-        Dim zippedFileStream As ICSharpCode.SharpZipLib.Zip.ZipOutputStream = New ICSharpCode.SharpZipLib.Zip.ZipOutputStream(System.IO.File.Create(dest))
+        Dim zippedFileStream As ICSharpCode.SharpZipLib.Zip.ZipOutputStream
         Try
+            zippedFileStream = New ICSharpCode.SharpZipLib.Zip.ZipOutputStream(System.IO.File.Create(dest))
             WriteFileData(zippedFileStream, fileStream, entry)
         Finally
             Try

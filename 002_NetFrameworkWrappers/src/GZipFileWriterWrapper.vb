@@ -24,13 +24,17 @@ Public Class GZipFileWriterWrapper
     End Sub
 
     Public Sub WriteBytes(ByRef bytes() As Byte)
+        sw.Flush()
         zs.Write(bytes, 0, bytes.Length)
     End Sub
 
     Public Sub Close()
         On Error Resume Next
         If Not sw Is Nothing Then sw.Close()
+        Dim closeError As System.Exception = Err.GetException()
         If Not zs Is Nothing Then zs.Close()
         If Not fs Is Nothing Then fs.Close()
+        On Error GoTo 0
+        If Not closeError Is Nothing Then Throw closeError
     End Sub
 End Class

@@ -10,8 +10,11 @@ Public Class WebClientWrapper
 
     Public Function DownloadFileAsString(ByVal url As String) As String
         Dim sr As New System.IO.StreamReader(w.OpenRead(url))
-        DownloadFileAsString = sr.ReadToEnd
-        sr.Close()
+        Try
+            DownloadFileAsString = sr.ReadToEnd
+        Finally
+            sr.Close()
+        End Try
     End Function
 
     Public Function DownloadFile(ByVal url As String, ByVal fileName As String)
