@@ -58,7 +58,7 @@ Public Class CompressTest
 
         Dim reader As New GZipFileReaderWrapper
         reader.Open(gzipFileName)
-        Dim i1 As Integer = 0
+        Dim linesRead As Integer = 0
         Dim line As String
         ' Stops at the first line that differs, which leaves the count short so the check below
         ' fails too.
@@ -68,12 +68,12 @@ Public Class CompressTest
                 results = False
                 Exit While
             End If
-            i1 += 1
+            linesRead += 1
         End While
         reader.Close()
 
         ' Requires exactly 500 lines, so both lost and extra lines fail the test.
-        If i1 <> linesWritten Then
+        If linesRead <> linesWritten Then
             results = False
         End If
         ReadLine1 = results

@@ -90,7 +90,7 @@ Public Class EncryptedFileTest
 
         Dim reader As New EncryptedFileReaderWrapper
         reader.Open(fileName, password, "")
-        Dim i1 As Integer = 0
+        Dim linesRead As Integer = 0
         Dim line As String
         ' ReadLine is expected to return each line without its CrLf, so every line compares equal
         ' to data.
@@ -100,12 +100,12 @@ Public Class EncryptedFileTest
                 results = False
                 Exit While
             End If
-            i1 += 1
+            linesRead += 1
         End While
         reader.Close()
 
         ' Requires exactly 500 lines to be read back before EOF.
-        If i1 <> linesWritten Then
+        If linesRead <> linesWritten Then
             results = False
         End If
         ReadLine1 = results
