@@ -13,8 +13,8 @@ Public Class EncryptedFileWriterWrapper
         If IV = String.Empty Then
             IVByte = New Byte() {0, 0, 0, 0, 0, 0, 0, 0}
         Else
-            Dim enc1 As New System.Text.ASCIIEncoding()
-            IVByte = enc1.GetBytes(IV)
+            Dim enc As New System.Text.ASCIIEncoding()
+            IVByte = enc.GetBytes(IV)
 
         End If
 
