@@ -42,7 +42,7 @@ Public Class EncryptedFileTest
 
     End Function
 
-    ' ERrror Trapping Test
+    ' Error trapping test
     Public Function WriteWithPassword2() As Boolean
 
         CheckDir()

@@ -45,9 +45,9 @@ Public Class WebClientTest
         Dim idealDestination As String = downloadSourceStream.ReadToEnd()
         downloadSourceStream.Close()
 
-        Dim retreivedStream As New StreamReader(fileSaveName)
-        Dim retrievedDestination As String = retreivedStream.ReadToEnd()
-        retreivedStream.Close()
+        Dim retrievedStream As New StreamReader(fileSaveName)
+        Dim retrievedDestination As String = retrievedStream.ReadToEnd()
+        retrievedStream.Close()
 
         DownloadFile1 = (idealDestination = retrievedDestination)
 
